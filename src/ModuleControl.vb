@@ -1,0 +1,34 @@
+Option Explicit On
+Imports System.Text.RegularExpressions
+
+Module ModuleControl
+    ''' <summary>
+    ''' Shared fields carry values between the worker thread and the UI thread.
+    ''' </summary>
+    Structure CommonInfo
+        Public Const WM_DRAWCLIPBOARD As Integer = &H308
+        Public Const WM_CHANGECBCHAIN As Integer = &H30D
+        Public Const AName = ".torrent"
+        ''' <summary>
+        ''' Only the first URL uses the two-level hash folder layout. The others take the hash file
+        ''' name directly.
+        ''' </summary>
+        Public Shared Url() As String = New String() {"http://bt.box.n0808.com/", "http://torcache.net/torrent/", "http://178.73.198.210/torrent/"}
+        Public Shared TextLineEnd, i, m, StartTemp, EndTemp As Integer
+        Public Shared mNextClipBoardViewerHWnd As IntPtr
+        Public Shared j, k, Temp, CBText, LineTemp As String
+        Public Shared CBTemp As Match
+        Public Shared CBCTemp As MatchCollection
+        Public Shared isView As Boolean = False
+        Public Shared isWndShows As Boolean = False
+        ''' <summary>
+        ''' The prefix is 20 characters, so matches are 40, 60 or 61 long.
+        ''' </summary>
+        Public Shared regM As New Regex("MAGNET:\?XT=URN:BTIH:[A-Z\d]{40}&?|[A-Z\d]{40}", RegexOptions.IgnoreCase)
+        ''' <summary>
+        ''' Bencoded "name" key followed by its byte length and a colon.
+        ''' </summary>
+        Public Shared regN As New Regex("name\d+:", RegexOptions.IgnoreCase)
+        Public Shared regH As New Regex("d8:announce\d+:", RegexOptions.IgnoreCase)
+    End Structure
+End Module
