@@ -39,6 +39,11 @@ Public Class Form1
         If e.KeyCode = 65 And e.Control = True Then
             TextBoxHash.SelectAll()
         End If
+        ' Lines end in CRLF, as the duplicate and blank-line removal count on; Mono types a bare LF.
+        If e.KeyCode = Keys.Enter Then
+            TextBoxHash.SelectedText = vbCrLf
+            e.SuppressKeyPress = True
+        End If
     End Sub
     Private Sub TextBoxHash_LostFocus(sender As Object, e As EventArgs) Handles TextBoxHash.LostFocus
         If Me.ToolStripButtonClipboard.Checked = True Then
@@ -53,9 +58,9 @@ Public Class Form1
             End If
             If CommonInfo.isWndShows = False Then
                 For CommonInfo.i = 0 To Me.TextBoxHash.Lines.Length - 1
-                    CommonInfo.m = Me.TextBoxHash.GetLineFromCharIndex(Me.TextBoxHash.SelectionStart)
+                    CommonInfo.m = LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)
                     If CommonInfo.i <> CommonInfo.m Then
-                        CommonInfo.j = Me.TextBoxHash.Lines(Me.TextBoxHash.GetLineFromCharIndex(Me.TextBoxHash.SelectionStart)).Trim.ToUpper
+                        CommonInfo.j = Me.TextBoxHash.Lines(LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)).Trim.ToUpper
                         CommonInfo.k = Me.TextBoxHash.Lines(CommonInfo.i).Trim.ToUpper
                         If CommonInfo.j = CommonInfo.k And CommonInfo.j.Length > 0 Then
                             If CommonInfo.m > 0 Then

@@ -18,7 +18,7 @@ Public Class Form2
         ButtonStop.Enabled = True
         ' Index of the last line, taken from the last character, so the loop below runs from 0 to
         ' this value inclusive.
-        ModuleControl.CommonInfo.TextLineEnd = Form1.TextBoxHash.GetLineFromCharIndex(Form1.TextBoxHash.TextLength - 1)
+        ModuleControl.CommonInfo.TextLineEnd = LineFromCharIndex(Form1.TextBoxHash, Form1.TextBoxHash.TextLength - 1)
         TextBoxInfo.Text = Nothing
         Td = New Thread(AddressOf ConverHash)
         Td.Start()

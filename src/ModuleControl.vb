@@ -31,4 +31,11 @@ Module ModuleControl
         Public Shared regN As New Regex("name\d+:", RegexOptions.IgnoreCase)
         Public Shared regH As New Regex("d8:announce\d+:", RegexOptions.IgnoreCase)
     End Structure
+
+    ''' <summary>
+    ''' 0-based line of the character at index, as on .NET Framework; Mono's TextBox counts from 1.
+    ''' </summary>
+    Function LineFromCharIndex(box As TextBox, index As Integer) As Integer
+        Return box.GetLineFromCharIndex(index) - If(Type.GetType("Mono.Runtime") Is Nothing, 0, 1)
+    End Function
 End Module
