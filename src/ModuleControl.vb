@@ -13,7 +13,7 @@ Module ModuleControl
         ''' Only the first URL uses the two-level hash folder layout. The others take the hash file
         ''' name directly.
         ''' </summary>
-        Public Shared Url() As String = New String() {"http://bt.box.n0808.com/", "http://torcache.net/torrent/", "http://178.73.198.210/torrent/"}
+        Public Shared Url() As String = My.Settings.Mirrors.Split(" "c)
         Public Shared TextLineEnd, i, m, StartTemp, EndTemp As Integer
         Public Shared mNextClipBoardViewerHWnd As IntPtr
         Public Shared j, k, Temp, CBText, LineTemp As String

@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://bt.box.n0808.com/ http://torcache.net/torrent/ http://178.73.198.210/torrent/")>  _
+        Public ReadOnly Property Mirrors() As String
+            Get
+                Return CType(Me("Mirrors"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
