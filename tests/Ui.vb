@@ -14,7 +14,7 @@ Friend Module Ui
         If main IsNot Nothing Then Return
         Dim shown As New ManualResetEvent(False)
         Dim loopThread As New Thread(Sub()
-                                         Dim form As Form = HashToMagnet.My.Forms.Form1
+                                         Dim form As Form = MainForm()
                                          AddHandler form.Shown, Sub() shown.Set()
                                          main = form
                                          Application.Run(form)
