@@ -33,9 +33,14 @@ Module ModuleControl
     End Structure
 
     ''' <summary>
-    ''' 0-based line of the character at index, as on .NET Framework; Mono's TextBox counts from 1.
+    ''' The line number Mono's TextBox gives the first line; .NET Framework's gives 0.
+    ''' </summary>
+    Private ReadOnly FirstLineNumber As Integer = If(Type.GetType("Mono.Runtime") Is Nothing, 0, 1)
+
+    ''' <summary>
+    ''' 0-based line of the character at index, as on .NET Framework.
     ''' </summary>
     Function LineFromCharIndex(box As TextBox, index As Integer) As Integer
-        Return box.GetLineFromCharIndex(index) - If(Type.GetType("Mono.Runtime") Is Nothing, 0, 1)
+        Return box.GetLineFromCharIndex(index) - FirstLineNumber
     End Function
 End Module
