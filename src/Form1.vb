@@ -57,6 +57,16 @@ Public Class Form1
                 Me.ToolStripButtonToMagnet.Enabled = True
             End If
             If CommonInfo.isWndShows = False Then
+                ' Pasted lines may end in a bare LF, but the removals below and in
+                ' ToolStripButtonToMagnet_Click take each line break as CRLF, so make them CRLF first,
+                ' with no removal during the change and the caret kept where it was.
+                If Me.TextBoxHash.Text.Replace(vbCrLf, "").Contains(vbLf) Then
+                    CommonInfo.m = Me.TextBoxHash.Text.Substring(0, Me.TextBoxHash.SelectionStart).Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf).Length
+                    CommonInfo.isWndShows = True
+                    Me.TextBoxHash.Text = Me.TextBoxHash.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+                    CommonInfo.isWndShows = False
+                    Me.TextBoxHash.Select(CommonInfo.m, 0)
+                End If
                 For CommonInfo.i = 0 To Me.TextBoxHash.Lines.Length - 1
                     CommonInfo.m = LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)
                     If CommonInfo.i <> CommonInfo.m Then

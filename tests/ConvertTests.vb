@@ -15,7 +15,7 @@ Public Class ConvertTests
     <Fact>
     Sub ConvertCompletesBareHashesAndDoubleClickCopiesTheLog()
         Dim magnet = "magnet:?xt=urn:btih:" & New String("B"c, 40)
-        OpenConvert("0123456789abcdefABCDEF0123456789abcdef01" & vbCrLf & vbCrLf & magnet & vbCrLf & magnet & "&dn=name" & vbCrLf & "not a hash")
+        OpenConvert("0123456789abcdefABCDEF0123456789abcdef01" & vbLf & vbLf & magnet & vbCrLf & vbCrLf & magnet & "&dn=name" & vbCrLf & "not a hash")
         Try
             Dim info = RunConvert()
             Assert.Equal({"magnet:?xt=urn:btih:0123456789ABCDEFABCDEF0123456789ABCDEF01", magnet, magnet & "&dn=name", "not a hash"}, OnUi(Function() MainForm.TextBoxHash.Lines))

@@ -48,15 +48,14 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Sub TypedDuplicateLineIsRemovedAndCtrlASelectsAll()
+    Sub TypedOrPastedDuplicateLineIsRemovedAndCtrlASelectsAll()
         Dim box = OnUi(Function() MainForm.TextBoxHash)
         OnUi(Sub()
                  box.Text = "not a hash"
                  box.Select(box.TextLength, 0)
                  RaiseInput(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
                  box.SelectedText = Hash
-                 RaiseInput(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
-                 box.SelectedText = " " & Hash.ToLower() & " "
+                 box.SelectedText = vbLf & " " & Hash.ToLower() & " "
              End Sub)
         Assert.Equal("not a hash" & vbCrLf & Hash, OnUi(Function() box.Text))
         OnUi(Sub() RaiseInput(box, "OnKeyDown", New KeyEventArgs(Keys.A Or Keys.Control)))
