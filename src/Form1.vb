@@ -46,7 +46,8 @@ Public Class Form1
         End If
     End Sub
     Private Sub TextBoxHash_LostFocus(sender As Object, e As EventArgs) Handles TextBoxHash.LostFocus
-        If Me.ToolStripButtonClipboard.Checked = True Then
+        ' The box also loses focus when the 转换 window opens, and capture stays paused while it shows.
+        If Me.ToolStripButtonClipboard.Checked = True And CommonInfo.isWndShows = False Then
             CommonInfo.isView = True
         End If
     End Sub

@@ -83,6 +83,12 @@ Public Class MainWindowTests
             SetClipboardFromAnotherProgram(Hash & " again, and " & other)
             WaitFor(Function() MainForm.TextBoxHash.Text.Contains(other))
             Assert.Equal({Hash, magnet, other}, OnUi(Function() MainForm.TextBoxHash.Lines))
+            OnUi(Function() MainForm.TextBoxHash.Focus())
+            OpenConvert(OnUi(Function() MainForm.TextBoxHash.Text))
+            SetClipboardFromAnotherProgram(New String("E"c, 40))
+            Thread.Sleep(1500)
+            CloseConvert()
+            Assert.Equal({Hash, magnet, other}, OnUi(Function() MainForm.TextBoxHash.Lines))
         Finally
             OnUi(Sub() MainForm.ToolStripButtonClipboard.PerformClick())
         End Try
