@@ -156,6 +156,9 @@ Public Class Form2
                                 Invoke(updateinfo, "失败(种子文件错误)" & vbCrLf & vbCrLf)
                                 Exit For
                             Catch ex As Exception
+                                ' An empty download throws before the reader is closed, which would
+                                ' keep the file open against the next mirror's download.
+                                If sr IsNot Nothing Then sr.Close()
                                 If o = 2 Then
                                     Try
                                         Invoke(updateinfo, "失败(下载文件错误)" & vbCrLf & vbCrLf)

@@ -83,8 +83,13 @@ Public Class ConvertTests
         StartMirror()
         Dim data = Torrent("种子 名")
         Serve("a/01/67/" & Hash & ".torrent", data)
-        Assert.Contains("成功" & vbCrLf & "【种子 名】", Download(Hash))
-        Assert.Equal({Path.Combine(folder, "种子 名.torrent")}, Directory.GetFiles(folder))
+        Dim emptyOnFirst = New String("E"c, 40)
+        Serve("a/EE/EE/" & emptyOnFirst & ".torrent", {})
+        Serve("b/" & emptyOnFirst & ".torrent", Torrent("second"))
+        Dim info = Download(Hash & vbCrLf & emptyOnFirst)
+        Assert.Contains("成功" & vbCrLf & "【种子 名】", info)
+        Assert.Contains("成功" & vbCrLf & "【second】", info)
+        Assert.Equal({Path.Combine(folder, "second.torrent"), Path.Combine(folder, "种子 名.torrent")}, Directory.GetFiles(folder).OrderBy(Function(f) f, StringComparer.Ordinal))
         Assert.Equal(data, IO.File.ReadAllBytes(Path.Combine(folder, "种子 名.torrent")))
     End Sub
 
