@@ -62,7 +62,7 @@ Public Class Form2
     ''' Worker thread. Each line is handled on its own, so one bad line does not stop the rest.
     ''' </summary>
     Private Sub ConverHash()
-        Dim Path As String = TextBoxPath.Text
+        Dim Path As String = Invoke(New Func(Of String)(Function() TextBoxPath.Text))
         Dim updateinfo As New Dg_updateInfo(AddressOf txtUpdate)
         Using wc As New WebClient
             Dim sr As StreamReader
