@@ -14,7 +14,7 @@ Public Class Form1
         Else
             CommonInfo.isView = False
             ChangeClipboardChain(Me.Handle, CommonInfo.mNextClipBoardViewerHWnd)
-            SendMessage(CommonInfo.mNextClipBoardViewerHWnd, &H30D, Me.Handle, CommonInfo.mNextClipBoardViewerHWnd)
+            SendMessage(CommonInfo.mNextClipBoardViewerHWnd, CommonInfo.WM_CHANGECBCHAIN, Me.Handle, CommonInfo.mNextClipBoardViewerHWnd)
         End If
     End Sub
 
@@ -35,8 +35,7 @@ Public Class Form1
     End Sub
 
     Private Sub TextBoxHash_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBoxHash.KeyDown
-        ' Key code 65 is A.
-        If e.KeyCode = 65 And e.Control = True Then
+        If e.KeyCode = Keys.A And e.Control = True Then
             TextBoxHash.SelectAll()
         End If
         ' Lines end in CRLF, as the duplicate and blank-line removal count on; Mono types a bare LF.
@@ -149,7 +148,7 @@ Public Class Form1
         Select Case m.Msg
             ' WM_DRAWCLIPBOARD must always be passed to the next viewer first, or every viewer
             ' after this one stops hearing about clipboard changes.
-            Case &H308
+            Case CommonInfo.WM_DRAWCLIPBOARD
                 SendMessage(CommonInfo.mNextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
                 '判断是否允许把剪贴板内容转换到接收控件
                 If Clipboard.ContainsText = True And CommonInfo.isView = True Then
@@ -162,7 +161,7 @@ Public Class Form1
                             If Me.TextBoxHash.TextLength > 0 Then
                                 ' Start each match on a new line, but add a CRLF only when the box
                                 ' does not already end in a line feed, so no empty lines appear.
-                                If Asc(Me.TextBoxHash.Text(Me.TextBoxHash.TextLength - 1)) <> &HA Then
+                                If Me.TextBoxHash.Text(Me.TextBoxHash.TextLength - 1) <> vbLf Then
                                     Me.TextBoxHash.AppendText(vbCrLf)
                                 End If
                             End If
@@ -170,7 +169,7 @@ Public Class Form1
                         Next
                     End If
                 End If
-            Case &H30D
+            Case CommonInfo.WM_CHANGECBCHAIN
                 '判断是否为第一个查看器窗口的句柄：
                 If m.WParam = CommonInfo.mNextClipBoardViewerHWnd Then
                     CommonInfo.mNextClipBoardViewerHWnd = m.LParam
