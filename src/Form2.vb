@@ -106,11 +106,11 @@ Public Class Form2
                                     ' The first mirror nests the file under its first and last two
                                     ' hash characters, e.g. hash "AB…CD" gives
                                     ' "AB/CD/AB…CD.torrent".
-                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp.Substring(0, 2) & "/" & ModuleControl.CommonInfo.Temp.Substring(38, 2) & "/" & ModuleControl.CommonInfo.Temp & ".torrent", Path & ModuleControl.CommonInfo.Temp & ".torrent")
+                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp.Substring(0, 2) & "/" & ModuleControl.CommonInfo.Temp.Substring(38, 2) & "/" & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 Else
-                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp & ".torrent", Path & ModuleControl.CommonInfo.Temp & ".torrent")
+                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 End If
-                                sr = New StreamReader(Path & ModuleControl.CommonInfo.Temp & ".torrent")
+                                sr = New StreamReader(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 t = sr.ReadLine
                                 ' A file is taken as a torrent only if its first line holds the
                                 ' bencoded "announce" key. The "name" key may sit on a later line.
@@ -135,14 +135,14 @@ Public Class Form2
                                         ' "12". Too few bytes throws, and the next mirror is
                                         ' tried.
                                         t = Encoding.UTF8.GetString(Encoding.UTF8.GetBytes(t), 0, CShort(name.Substring(4, name.Length - 5)))
-                                        If File.Exists(Path & t & ModuleControl.CommonInfo.AName) Then
-                                            My.Computer.FileSystem.DeleteFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.AName)
+                                        If File.Exists(Path & t & ModuleControl.CommonInfo.TorrentExtension) Then
+                                            My.Computer.FileSystem.DeleteFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                             Invoke(updateinfo, "失败(文件已存在)" & vbCrLf & vbCrLf)
                                             Exit For
                                         Else
                                             ' RenameFile takes only the new file name, so the file
                                             ' stays in Path.
-                                            My.Computer.FileSystem.RenameFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.AName, t & ModuleControl.CommonInfo.AName)
+                                            My.Computer.FileSystem.RenameFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, t & ModuleControl.CommonInfo.TorrentExtension)
                                             Invoke(updateinfo, "成功" & vbCrLf & "【" & t & "】" & vbCrLf & vbCrLf)
                                             Exit For
                                         End If
@@ -152,7 +152,7 @@ Public Class Form2
                                 End If
                                 ' Reached when the file has no announce header or no name. The
                                 ' file is deleted and no other mirror is tried.
-                                My.Computer.FileSystem.DeleteFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.AName)
+                                My.Computer.FileSystem.DeleteFile(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 Invoke(updateinfo, "失败(种子文件错误)" & vbCrLf & vbCrLf)
                                 Exit For
                             Catch ex As Exception

@@ -8,7 +8,7 @@ Module ModuleControl
     Structure CommonInfo
         Public Const WM_DRAWCLIPBOARD As Integer = &H308
         Public Const WM_CHANGECBCHAIN As Integer = &H30D
-        Public Const AName = ".torrent"
+        Public Const TorrentExtension = ".torrent"
         ''' <summary>
         ''' Only the first URL uses the two-level hash folder layout. The others take the hash file
         ''' name directly.
