@@ -72,7 +72,7 @@ Public Class Form2
             Dim av As Match
             For b = 0 To ModuleControl.CommonInfo.TextLineEnd
                 Invoke(New Dg_Get(AddressOf GetUpdate), b)
-                Invoke(updateinfo, CStr(b + 1) & ". " & ModuleControl.CommonInfo.Temp & vbCrLf)
+                Invoke(updateinfo, (b + 1) & ". " & ModuleControl.CommonInfo.Temp & vbCrLf)
                 av = ModuleControl.CommonInfo.regM.Match(ModuleControl.CommonInfo.Temp)
                 ' The match must start the line. The magnet prefix is 20 characters, so a hit is
                 ' 40 (bare hash), 60 (prefix plus hash) or 61 (with a trailing "&").
@@ -129,7 +129,7 @@ Public Class Form2
                                     sr.Close()
                                     If name <> "" Then
                                         ' Keeps the text after the "name<n>:" token.
-                                        t = t.Substring(t.IndexOf(name) + name.Length, t.Length - t.Substring(0, t.IndexOf(name) + name.Length).Length)
+                                        t = t.Substring(t.IndexOf(name) + name.Length)
                                         ' The bencoded length counts bytes, so the name is cut
                                         ' from the UTF-8 bytes. "name12:" gives Substring(4, 2) =
                                         ' "12". Too few bytes throws, and the next mirror is
