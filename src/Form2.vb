@@ -40,20 +40,20 @@ Public Class Form2
         GroupBoxAdv.Enabled = True
         ButtonStop.Enabled = False
     End Sub
-    Delegate Sub Dg_updateHash(ByVal i As Integer, ByVal j As Integer, ByVal k As String)
-    Private Sub HashUpdate(ByVal i As Integer, ByVal j As Integer, ByVal k As String)
+    Delegate Sub Dg_updateHash(ByVal start As Integer, ByVal length As Integer, ByVal hash As String)
+    Private Sub HashUpdate(ByVal start As Integer, ByVal length As Integer, ByVal hash As String)
         ' Only a bare 40-character line is replaced, and always by a single line, so line indexes
         ' read for later lines stay valid.
-        Form1.TextBoxHash.Select(i, j)
-        Form1.TextBoxHash.SelectedText = "magnet:?xt=urn:btih:" & k
+        Form1.TextBoxHash.Select(start, length)
+        Form1.TextBoxHash.SelectedText = "magnet:?xt=urn:btih:" & hash
     End Sub
     Delegate Sub Dg_Get(ByVal i As Integer)
     Private Sub GetUpdate(ByVal i As Integer)
-        ' Results go through shared fields because Invoke with a Sub returns nothing. EndTemp is
+        ' Results go through shared fields because Invoke with a Sub returns nothing. LineLength is
         ' the untrimmed length, so the replacement covers the whole line, padding included.
         ModuleControl.CommonInfo.Temp = Form1.TextBoxHash.Lines(i).Trim.ToUpper
-        ModuleControl.CommonInfo.StartTemp = Form1.TextBoxHash.GetFirstCharIndexFromLine(i)
-        ModuleControl.CommonInfo.EndTemp = Form1.TextBoxHash.Lines(i).Length
+        ModuleControl.CommonInfo.LineStart = Form1.TextBoxHash.GetFirstCharIndexFromLine(i)
+        ModuleControl.CommonInfo.LineLength = Form1.TextBoxHash.Lines(i).Length
     End Sub
 #End Region
 
@@ -90,7 +90,7 @@ Public Class Form2
                     End If
                     If av.Length = 40 Then
                         Invoke(updateinfo, "转换：补完Hash字串" & vbCrLf)
-                        Invoke(New Dg_updateHash(AddressOf HashUpdate), ModuleControl.CommonInfo.StartTemp, ModuleControl.CommonInfo.EndTemp, ModuleControl.CommonInfo.Temp)
+                        Invoke(New Dg_updateHash(AddressOf HashUpdate), ModuleControl.CommonInfo.LineStart, ModuleControl.CommonInfo.LineLength, ModuleControl.CommonInfo.Temp)
                     Else
                         Invoke(updateinfo, "转换：跳过(字串是磁力链接)" & vbCrLf)
                     End If

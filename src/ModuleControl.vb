@@ -14,7 +14,7 @@ Module ModuleControl
         ''' name directly.
         ''' </summary>
         Public Shared Url() As String = My.Settings.Mirrors.Split(" "c)
-        Public Shared TextLineEnd, i, m, StartTemp, EndTemp As Integer
+        Public Shared TextLineEnd, i, m, LineStart, LineLength As Integer
         Public Shared mNextClipBoardViewerHWnd As IntPtr
         Public Shared j, k, Temp, CBText, LineTemp As String
         Public Shared CBTemp As Match
