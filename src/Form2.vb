@@ -7,7 +7,7 @@ Imports System.IO, System.Net, System.Threading, System.Text, System.Text.Regula
 ''' </summary>
 Public Class Form2
 
-#Region "声明凋叙"
+#Region "声明变量"
     Private Td As Thread
 #End Region
 
@@ -20,7 +20,7 @@ Public Class Form2
         ' this value inclusive.
         ModuleControl.CommonInfo.TextLineEnd = LineFromCharIndex(Form1.TextBoxHash, Form1.TextBoxHash.TextLength - 1)
         TextBoxInfo.Text = Nothing
-        Td = New Thread(AddressOf ConverHash)
+        Td = New Thread(AddressOf ConvertHash)
         Td.Start()
     End Sub
 #End Region
@@ -61,34 +61,34 @@ Public Class Form2
     ''' <summary>
     ''' Worker thread. Each line is handled on its own, so one bad line does not stop the rest.
     ''' </summary>
-    Private Sub ConverHash()
+    Private Sub ConvertHash()
         Dim Path As String = Invoke(New Func(Of String)(Function() TextBoxPath.Text))
         Dim updateinfo As New Dg_updateInfo(AddressOf txtUpdate)
         Using wc As New WebClient
             Dim sr As StreamReader
             Dim t, name As String
-            Dim b As Integer
-            Dim o As Byte
-            Dim av As Match
-            For b = 0 To ModuleControl.CommonInfo.TextLineEnd
-                Invoke(New Dg_Get(AddressOf GetUpdate), b)
-                Invoke(updateinfo, (b + 1) & ". " & ModuleControl.CommonInfo.Temp & vbCrLf)
-                av = ModuleControl.CommonInfo.regM.Match(ModuleControl.CommonInfo.Temp)
+            Dim lineIndex As Integer
+            Dim mirror As Byte
+            Dim hashMatch As Match
+            For lineIndex = 0 To ModuleControl.CommonInfo.TextLineEnd
+                Invoke(New Dg_Get(AddressOf GetUpdate), lineIndex)
+                Invoke(updateinfo, (lineIndex + 1) & ". " & ModuleControl.CommonInfo.Temp & vbCrLf)
+                hashMatch = ModuleControl.CommonInfo.regM.Match(ModuleControl.CommonInfo.Temp)
                 ' The match must start the line. The magnet prefix is 20 characters, so a hit is
                 ' 40 (bare hash), 60 (prefix plus hash) or 61 (with a trailing "&").
-                If av.Success And av.Index = 0 Then
+                If hashMatch.Success And hashMatch.Index = 0 Then
                     ' A 40 or 60 hit must cover the whole trimmed line. A 61 hit is accepted only
                     ' when more text follows the "&".
-                    If av.Length = ModuleControl.CommonInfo.Temp.Length And av.Length <> 61 Then
-                        If av.Length = 60 Then
-                            ModuleControl.CommonInfo.Temp = av.Value.Substring(20, 40)
+                    If hashMatch.Length = ModuleControl.CommonInfo.Temp.Length And hashMatch.Length <> 61 Then
+                        If hashMatch.Length = 60 Then
+                            ModuleControl.CommonInfo.Temp = hashMatch.Value.Substring(20, 40)
                         End If
-                    ElseIf av.Length = 61 And ModuleControl.CommonInfo.Temp.Length > 64 Then
-                        ModuleControl.CommonInfo.Temp = av.Value.Substring(20, 40)
+                    ElseIf hashMatch.Length = 61 And ModuleControl.CommonInfo.Temp.Length > 64 Then
+                        ModuleControl.CommonInfo.Temp = hashMatch.Value.Substring(20, 40)
                     Else
-                        GoTo NMM
+                        GoTo WrongFormat
                     End If
-                    If av.Length = 40 Then
+                    If hashMatch.Length = 40 Then
                         Invoke(updateinfo, "转换：补完Hash字串" & vbCrLf)
                         Invoke(New Dg_updateHash(AddressOf HashUpdate), ModuleControl.CommonInfo.LineStart, ModuleControl.CommonInfo.LineLength, ModuleControl.CommonInfo.Temp)
                     Else
@@ -100,15 +100,15 @@ Public Class Form2
                         ' Mirrors are tried in order. Any download that succeeds ends the loop,
                         ' whatever the file holds, and only a failure on the last mirror is
                         ' reported.
-                        For o = 0 To 2
+                        For mirror = 0 To 2
                             Try
-                                If o = 0 Then
+                                If mirror = 0 Then
                                     ' The first mirror nests the file under its first and last two
                                     ' hash characters, e.g. hash "AB…CD" gives
                                     ' "AB/CD/AB…CD.torrent".
-                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp.Substring(0, 2) & "/" & ModuleControl.CommonInfo.Temp.Substring(38, 2) & "/" & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
+                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(mirror) & ModuleControl.CommonInfo.Temp.Substring(0, 2) & "/" & ModuleControl.CommonInfo.Temp.Substring(38, 2) & "/" & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 Else
-                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(o) & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
+                                    wc.DownloadFile(ModuleControl.CommonInfo.Url(mirror) & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension, Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 End If
                                 sr = New StreamReader(Path & ModuleControl.CommonInfo.Temp & ModuleControl.CommonInfo.TorrentExtension)
                                 t = sr.ReadLine
@@ -159,7 +159,7 @@ Public Class Form2
                                 ' An empty download throws before the reader is closed, which would
                                 ' keep the file open against the next mirror's download.
                                 If sr IsNot Nothing Then sr.Close()
-                                If o = 2 Then
+                                If mirror = 2 Then
                                     Try
                                         Invoke(updateinfo, "失败(下载文件错误)" & vbCrLf & vbCrLf)
                                     Catch exa As Exception
@@ -170,7 +170,7 @@ Public Class Form2
                         Next
                     End If
                 Else
-NMM:
+WrongFormat:
                     Invoke(updateinfo, "错误：不正确的格式" & vbCrLf & vbCrLf)
                 End If
             Next
@@ -233,7 +233,7 @@ NMM:
     Private Sub TextBoxPath_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles TextBoxPath.MouseDoubleClick
         If FolderBrowserDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Dim Path As String = FolderBrowserDialog.SelectedPath
-            ' ConverHash joins Path and file names directly, so the folder must end in "\". A
+            ' ConvertHash joins Path and file names directly, so the folder must end in "\". A
             ' drive root already does.
             If Path.Chars(Path.Length - 1) <> "\" Then
                 Path += "\"
