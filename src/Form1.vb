@@ -6,8 +6,8 @@ Public Class Form1
     Declare Auto Function SendMessage Lib "User32" (ByVal HWnd As IntPtr, ByVal Msg As Int32, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Int64
     '剪切板查看器新增和移除，如果查看器链中的第一个窗口被销毁，
     '应用程序必须从查看器链中移除自己，并保存另一个返回值
-    Public Sub NewViewer(bool As Boolean)
-        If bool = True Then
+    Public Sub NewViewer(watch As Boolean)
+        If watch = True Then
             '获取下一个查看器的句柄
             CommonInfo.mNextClipBoardViewerHWnd = SetClipboardViewer(Me.Handle)
             CommonInfo.isView = True
