@@ -70,9 +70,9 @@ Public Class Form1
                 For CommonInfo.i = 0 To Me.TextBoxHash.Lines.Length - 1
                     CommonInfo.m = LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)
                     If CommonInfo.i <> CommonInfo.m Then
-                        CommonInfo.j = Me.TextBoxHash.Lines(LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)).Trim.ToUpper
-                        CommonInfo.k = Me.TextBoxHash.Lines(CommonInfo.i).Trim.ToUpper
-                        If CommonInfo.j = CommonInfo.k And CommonInfo.j.Length > 0 Then
+                        CommonInfo.CaretLine = Me.TextBoxHash.Lines(LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)).Trim.ToUpper
+                        CommonInfo.OtherLine = Me.TextBoxHash.Lines(CommonInfo.i).Trim.ToUpper
+                        If CommonInfo.CaretLine = CommonInfo.OtherLine And CommonInfo.CaretLine.Length > 0 Then
                             If CommonInfo.m > 0 Then
                                 Me.TextBoxHash.Select(Me.TextBoxHash.GetFirstCharIndexFromLine(CommonInfo.m) - 2, Me.TextBoxHash.Lines(CommonInfo.m).Length + 2)
                             Else

@@ -16,7 +16,7 @@ Module ModuleControl
         Public Shared Url() As String = My.Settings.Mirrors.Split(" "c)
         Public Shared TextLineEnd, i, m, LineStart, LineLength As Integer
         Public Shared mNextClipBoardViewerHWnd As IntPtr
-        Public Shared j, k, Temp, CBText, LineTemp As String
+        Public Shared CaretLine, OtherLine, Temp, CBText As String
         Public Shared CBTemp As Match
         Public Shared CBCTemp As MatchCollection
         Public Shared isView As Boolean = False
