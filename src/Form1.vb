@@ -70,7 +70,7 @@ Public Class Form1
                 For CommonInfo.i = 0 To Me.TextBoxHash.Lines.Length - 1
                     CommonInfo.m = LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)
                     If CommonInfo.i <> CommonInfo.m Then
-                        CommonInfo.CaretLine = Me.TextBoxHash.Lines(LineFromCharIndex(Me.TextBoxHash, Me.TextBoxHash.SelectionStart)).Trim.ToUpper
+                        CommonInfo.CaretLine = Me.TextBoxHash.Lines(CommonInfo.m).Trim.ToUpper
                         CommonInfo.OtherLine = Me.TextBoxHash.Lines(CommonInfo.i).Trim.ToUpper
                         If CommonInfo.CaretLine = CommonInfo.OtherLine And CommonInfo.CaretLine.Length > 0 Then
                             If CommonInfo.m > 0 Then
